@@ -1,0 +1,54 @@
+Option Strict Off
+
+Imports System.Data.Odbc
+Imports System.IO
+Imports System.Net
+Module MODE
+
+    Function mycmd(ByVal ip As String, ByVal data As String, ByVal uid As String, ByVal pwd As String, ByVal cmdstr As String) As String
+        Dim xcmd As String
+        Dim strsql As String = "DRIVER={MySQL ODBC 3.51 Driver};SERVER=" & ip & ";DATABASE=" & data & ";UID=" & uid & ";PWD=" & pwd & ";OPTION=3;"
+        Dim conn As New OdbcConnection(strsql)
+        Try
+            conn.Open()
+            Dim simd As New OdbcCommand(cmdstr, conn)
+            xcmd = simd.ExecuteNonQuery()
+            conn.Close()
+        Catch ex As Exception
+            xcmd = 1
+        End Try
+        Return xcmd
+    End Function
+
+    Function inser(ByVal userid As String, ByVal password As String) As String
+        inser = "insert into account (name, password, superpass,VIP,netbar_ip) values ('" & SqlText(userid) & "','" & SqlText(password) & "','MCYS','0','" & SqlText(GetIP()) & "');"
+    End Function
+
+    Function inser2(ByVal userid As String, ByVal password As String) As String
+        inser2 = "insert into account (name, password, superpass,VIP,netbar_ip, reg_date) values ('" & SqlText(userid) & "','" & SqlText(password) & "','MCYS','0','" & SqlText(GetIP()) & "','" & Date.Now & "');"
+    End Function
+
+    Function scan(ByVal xuserid As String) As String
+        scan = "select * from account where name='" & SqlText(xuserid) & "';"
+    End Function
+
+    Private Function SqlText(ByVal value As String) As String
+        If value Is Nothing Then Return ""
+        Return value.Replace("\", "\\").Replace("'", "''")
+    End Function
+
+    Function GetIP() As String
+        Try
+            Dim request As HttpWebRequest
+            Dim response As HttpWebResponse
+            request = WebRequest.Create(New Uri("http://adr.example/"))
+            request.Method = "GET"
+            response = request.GetResponse
+            GetIP = (New StreamReader(response.GetResponseStream())).ReadToEnd()
+            response.Close()
+        Catch ex As Exception
+            GetIP = ex.ToString()
+        End Try
+    End Function
+
+End Module
