@@ -5,6 +5,17 @@ Imports System.IO
 Imports System.Net
 Module MODE
 
+    Sub Main(ByVal args() As String)
+        Dim run = Function(sql As String) mycmd(args(0), args(1), args(2), args(3), sql)
+        If run(scan(args(4))) <> "0" Then
+            Console.WriteLine(args(4) & " is taken, or the server can't be reached")
+            Return
+        End If
+        run(inser2(args(4), args(5)))
+        If run(scan(args(4))) = "0" Then run(inser(args(4), args(5)))
+        Console.WriteLine(args(4) & If(run(scan(args(4))) = "0", " is not registered", " is registered"))
+    End Sub
+
     Function mycmd(ByVal ip As String, ByVal data As String, ByVal uid As String, ByVal pwd As String, ByVal cmdstr As String) As String
         Dim xcmd As String
         Dim strsql As String = "DRIVER={MySQL ODBC 3.51 Driver};SERVER=" & ip & ";DATABASE=" & data & ";UID=" & uid & ";PWD=" & pwd & ";OPTION=3;"
