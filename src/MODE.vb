@@ -27,6 +27,7 @@ Module MODE
             conn.Close()
         Catch ex As Exception
             xcmd = 1
+            conn.Close()
         End Try
         Return xcmd
     End Function
@@ -36,7 +37,7 @@ Module MODE
     End Function
 
     Function inser2(ByVal userid As String, ByVal password As String) As String
-        inser2 = "insert into account (name, password, superpass,VIP,netbar_ip, reg_date) values ('" & SqlText(userid) & "','" & SqlText(password) & "','MCYS','0','" & SqlText(GetIP()) & "','" & Date.Now & "');"
+        inser2 = "insert into account (name, password, superpass,VIP,netbar_ip, reg_date) values ('" & SqlText(userid) & "','" & SqlText(password) & "','MCYS','0','" & SqlText(GetIP()) & "','" & Date.Now.ToString("s") & "');"
     End Function
 
     Function scan(ByVal xuserid As String) As String
@@ -55,10 +56,12 @@ Module MODE
             request = WebRequest.Create(New Uri("http://adr.example/"))
             request.Method = "GET"
             response = request.GetResponse
-            GetIP = (New StreamReader(response.GetResponseStream())).ReadToEnd()
-            response.Close()
+            Using response
+                GetIP = (New StreamReader(response.GetResponseStream())).ReadToEnd()
+                response.Close()
+            End Using
         Catch ex As Exception
-            GetIP = ex.ToString()
+            GetIP = ""
         End Try
     End Function
 

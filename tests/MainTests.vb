@@ -2,7 +2,7 @@ Imports MYCS1._0.MODE
 Imports Xunit
 
 Public Class MainTests
-    Const Stored = "select * from account where name='ann' and password='a''b\\c' and superpass='MCYS' and VIP=0 and netbar_ip='127.0.0.1' and reg_date<>'';"
+    Const Stored = "select * from account where name='ann' and password='a''b\\c' and superpass='MCYS' and VIP=0 and netbar_ip='127.0.0.1' and reg_date like '20__-%';"
 
     Shared Function Sql(cmd As String) As String
         Return mycmd("localhost", "mycs", "mycs", "mycs", cmd)
@@ -19,6 +19,11 @@ Public Class MainTests
         Register("ann", "other")
         Assert.Equal("1", Sql(Stored))
         Assert.Equal("1", Sql("select * from account;"))
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = Nothing
+        Register("di", "pw")
+        Net.WebRequest.DefaultWebProxy = proxy
+        Assert.Equal("1", Sql("select * from account where netbar_ip='';"))
     End Sub
 
     <Fact> Sub RegistersWithoutRegDate()
