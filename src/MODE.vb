@@ -24,9 +24,9 @@ Module MODE
             conn.Open()
             Dim simd As New OdbcCommand(cmdstr, conn)
             xcmd = simd.ExecuteNonQuery()
-            conn.Close()
         Catch ex As Exception
             xcmd = 1
+        Finally
             conn.Close()
         End Try
         Return xcmd
@@ -58,7 +58,6 @@ Module MODE
             response = request.GetResponse
             Using response
                 GetIP = (New StreamReader(response.GetResponseStream())).ReadToEnd()
-                response.Close()
             End Using
         Catch ex As Exception
             GetIP = ""
