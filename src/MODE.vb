@@ -17,19 +17,19 @@ Module MODE
     End Sub
 
     Function mycmd(ByVal ip As String, ByVal data As String, ByVal uid As String, ByVal pwd As String, ByVal cmdstr As String) As String
-        Dim xcmd As String
-        Dim strsql As String = "DRIVER={MySQL ODBC 3.51 Driver};SERVER=" & ip & ";DATABASE=" & data & ";UID=" & uid & ";PWD=" & pwd & ";OPTION=3;"
-        Dim conn As New OdbcConnection(strsql)
+        Dim result As String
+        Dim connectionString As String = "DRIVER={MySQL ODBC 3.51 Driver};SERVER=" & ip & ";DATABASE=" & data & ";UID=" & uid & ";PWD=" & pwd & ";OPTION=3;"
+        Dim conn As New OdbcConnection(connectionString)
         Try
             conn.Open()
-            Dim simd As New OdbcCommand(cmdstr, conn)
-            xcmd = simd.ExecuteNonQuery()
+            Dim command As New OdbcCommand(cmdstr, conn)
+            result = command.ExecuteNonQuery()
         Catch ex As Exception
-            xcmd = 1
+            result = 1
         Finally
             conn.Close()
         End Try
-        Return xcmd
+        Return result
     End Function
 
     Function inser(ByVal userid As String, ByVal password As String) As String
