@@ -40,8 +40,8 @@ Module MODE
         inser2 = "insert into account (name, password, superpass,VIP,netbar_ip, reg_date) values ('" & SqlText(userid) & "','" & SqlText(password) & "','MCYS','0','" & SqlText(GetIP()) & "','" & Date.Now.ToString("s") & "');"
     End Function
 
-    Function scan(ByVal xuserid As String) As String
-        scan = "select * from account where name='" & SqlText(xuserid) & "';"
+    Function scan(ByVal userid As String) As String
+        scan = "select * from account where name='" & SqlText(userid) & "';"
     End Function
 
     Private Function SqlText(ByVal value As String) As String
